@@ -9,7 +9,7 @@
 ''' </summary>
 Public Class HECRASController
 
-    Private ReadOnly geometryNodes As New HECRASGeometry
+    Private ReadOnly projectGeometry As New HECRASGeometry
     ' Keyed by plan,river,reach,RS,variable as they stand in the file; holds the five profile values.
     Private ReadOnly outputs As New Dictionary(Of String, Double())
     Private ReadOnly plans As New HashSet(Of String)
@@ -17,14 +17,14 @@ Public Class HECRASController
 
     Public Sub Project_Open(file As String)
 
-        geometryNodes.Nodes.Clear()
+        projectGeometry.Nodes.Clear()
         outputs.Clear()
         plans.Clear()
         currentPlan = Nothing
 
         For Each line As String In IO.File.ReadAllLines(file)
             If line.StartsWith("Node=") Then
-                geometryNodes.Nodes.Add(line.Substring(5).Split(","c))
+                projectGeometry.Nodes.Add(line.Substring(5).Split(","c))
             ElseIf line.StartsWith("Output=") Then
                 Dim fields As String() = line.Substring(7).Split(","c)
                 plans.Add(fields(0))
@@ -75,7 +75,7 @@ Public Class HECRASController
     ''' </summary>
     Public Sub Geometry_GetNodes(river As Long, reach As Long, ByRef nnodes As Long, ByRef rsnames As Array, ByRef nodetypes As Array)
 
-        Dim reachNodes As List(Of String()) = geometryNodes.ReachNodes(river, reach)
+        Dim reachNodes As List(Of String()) = projectGeometry.ReachNodes(river, reach)
 
         nnodes = reachNodes.Count
         rsnames = Array.CreateInstance(GetType(String), {reachNodes.Count}, {1})
@@ -90,7 +90,7 @@ Public Class HECRASController
 
     Public Function Geometry() As HECRASGeometry
 
-        Geometry = geometryNodes
+        Geometry = projectGeometry
 
     End Function
 
@@ -101,7 +101,7 @@ Public Class HECRASController
     Public Function Output_NodeOutput(river As Long, reach As Long, n As Long, updn As Integer, profile As Long, variable As Long) As Double
 
         Dim values As Double() = Nothing
-        Dim key As String = String.Join(",", currentPlan, river, reach, geometryNodes.NodeRS(river, reach, n), variable)
+        Dim key As String = String.Join(",", currentPlan, river, reach, projectGeometry.NodeRS(river, reach, n), variable)
 
         If outputs.TryGetValue(key, values) Then Return values(CInt(profile) - 1)
         Return 0
