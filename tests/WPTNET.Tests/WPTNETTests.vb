@@ -26,20 +26,22 @@ Public Class WPTNETTests
         Return IO.File.ReadAllLines(IO.Path.Combine(scratch, variable & ".csv"))
     End Function
 
-    ' Checks the header, the ExistCond row of RS 200 and that the bridge row is all zeros.
-    Private Sub AssertJob(variable As String, header As String, row200 As String)
+    ' Checks the header, the ExistCond row of RS 200 and that the bridge row is all zeros, and
+    ' answers the file's lines.
+    Private Function AssertJob(variable As String, header As String, row200 As String) As String()
         Dim lines As String() = Run("ExistCond", variable)
         Assert.Equal(header, lines(0))
         Assert.Equal(row200, lines(2))
         Assert.Equal(String.Join(",", Enumerable.Repeat("0", header.Split(","c).Length)), lines(3))
-    End Sub
+        Return lines
+    End Function
 
     <Fact>
     Public Sub LosDf()
-        AssertJob("los_df", "Riv_Sta,LOB,ROB,Avg_Bank_El,WSEL10YR,WSEL25YR,WSEL50YR,WSEL100YR,WSEL500YR,xArea",
-                  "200,103.9,103.6,103.6,104.2,104.7,105.1,105.5,106.3,706.6")
+        Dim lines As String() = AssertJob("los_df", "Riv_Sta,LOB,ROB,Avg_Bank_El,WSEL10YR,WSEL25YR,WSEL50YR,WSEL100YR,WSEL500YR,xArea",
+                                          "200,103.9,103.6,103.6,104.2,104.7,105.1,105.5,106.3,706.6")
         ' At RS 300 the left bank is the lower one.
-        Assert.StartsWith("300,104.8,105.3,104.8,", IO.File.ReadAllLines(IO.Path.Combine(scratch, "los_df.csv"))(1))
+        Assert.StartsWith("300,104.8,105.3,104.8,", lines(1))
     End Sub
 
     <Fact>
